@@ -1,0 +1,46 @@
+Imports System.Text.RegularExpressions
+
+''' <summary> "Year" オブジェクト（"TYER"） </summary>
+Public Class Year
+	Inherits TextInformationFrame
+
+	Public Sub New()
+		MyBase.New("TYER")
+	End Sub
+
+	''' <summary> テキスト エンコーディング </summary>
+	Private _TextEncoding As TextEncoding = TextEncoding.ISO_8859_1
+	''' <summary> Get/Set: テキスト エンコーディング<br/>----------- </summary>
+	Public Shadows Property TextEncoding() As TextEncoding
+		Get
+			Return _TextEncoding
+		End Get
+		Set(ByVal value As TextEncoding)
+			' Because of Shadows, this check applies only through a Year reference; any other
+			' encoding throws.
+			If value <> TextEncoding.ISO_8859_1 Then
+				Throw New ID3v2Exception("数字文字列はすべて、必ず ISO-8859-1 でエンコードされなければいけません")
+			Else
+				_TextEncoding = value
+			End If
+		End Set
+	End Property
+
+	''' <summary> テキスト情報 </summary>
+	Private _Information As String = ""
+	''' <summary> Get/Set: テキスト情報<br/>----------- </summary>
+	Public Shadows Property Information() As String
+		Get
+			Return _Information
+		End Get
+		Set(ByVal value As String)
+			' Exactly four digits: "1999" passes, while "99" and "" fail, so the default "" is
+			' never accepted through this setter.
+			If Not Regex.IsMatch(value, "^[0-9]{4}$") Then
+				Throw New ID3v2Exception("「年」フレームの「情報」は、数字文字列かつ４文字でなければなりません")
+			Else
+				_Information = value
+			End If
+		End Set
+	End Property
+End Class
