@@ -18,9 +18,9 @@ Friend Class ID3v2ExtendedHeaderReader
 
         Dim ExtendedFlags As System.Collections.BitArray = ReadExtendedFlags()
 
-        ' BitArray numbers bits from the lowest bit of the first byte, so index 15 is the top
-        ' bit (0x80) of the second flag byte.
-        ID3v2ExtendedHeader.IsCRCDataPresent = ExtendedFlags.Item(15)
+        ' BitArray numbers bits from the lowest bit of the first byte, so index 7 is the top
+        ' bit (0x80) of the first flag byte, the CRC flag.
+        ID3v2ExtendedHeader.IsCRCDataPresent = ExtendedFlags.Item(7)
 
         ' The padding size sits between the flags and the CRC, so these reads must keep this
         ' order.
