@@ -103,9 +103,10 @@ Friend MustInherit Class ID3v2FrameOperation
         FlagBits(&H7) = _ID3v2Frame.IsCompression
         FlagBits(&H6) = _ID3v2Frame.IsEncryption
         FlagBits(&H5) = _ID3v2Frame.IsGroupingIdentity
-        ' CopyTo puts index i in byte i \ 8 at bit i Mod 8; for example index &HF becomes &H80
-        ' of FlagByteAllay(1).
+        ' CopyTo puts index i in byte i \ 8 at bit i Mod 8, so index &HF becomes &H80 of
+        ' FlagByteAllay(1); the reversal makes that the first flag byte, as SetFrameHeader reads it.
         FlagBits.CopyTo(FlagByteAllay, 0)
+        Array.Reverse(FlagByteAllay)
         DataWriter.Write(FlagByteAllay)
 
         ' Data

@@ -21,4 +21,11 @@ Public Class FrameOperationTests
         Assert.Equal("calm", Read.Value)
     End Sub
 
+    <Fact>
+    Public Sub FrameFlagsGoInTheFirstFlagByteFirst()
+        Dim Bytes = ID3v2FrameOperationFactory.Create("TENC").Create(New EncodedBy()).ToArray()
+
+        Assert.Equal({CByte(&H40), CByte(0)}, Bytes.Skip(8).Take(2).ToArray())
+    End Sub
+
 End Class

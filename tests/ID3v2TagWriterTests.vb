@@ -1,0 +1,58 @@
+Imports System.IO
+Imports Xunit
+
+Public Class ID3v2TagWriterTests
+
+    Private Shared Function Write(_ID3v2Tag As ID3v2Tag) As Byte()
+        Dim Output As New MemoryStream()
+        Call New ID3v2TagWriter(Output).Write(_ID3v2Tag)
+        Return Output.ToArray()
+    End Function
+
+    <Fact>
+    Public Sub WrittenTagReadsBackWithExtendedHeaderCRCPaddingAndAudio()
+        Dim Tag As New ID3v2Tag(New MemoryStream({CByte(&HFF), CByte(&HFB), CByte(9)}))
+        Tag.IsExperimentalIndicator = True
+        Tag.SetIsExtendedHeader(True)
+        Tag.ID3v2ExtendedHeader.IsCRCDataPresent = True
+        Tag.Padding = 200
+        Tag.ID3v2Frames.Add(New TitleOrSongnameOrContentDescription With {.Information = "Song"})
+
+        Dim Bytes = Write(Tag)
+        Dim Result = ID3v2TagReaderTests.Read(Bytes)
+
+        ' 4 + 10 extended header bytes, a 16-byte frame and 200 bytes of padding: 230 = 1 * 128 + 102.
+        Assert.Equal({CByte(0), CByte(0), CByte(1), CByte(102)}, Bytes.Skip(6).Take(4).ToArray())
+        Assert.Equal(230, Tag.ID3v2Size)
+        Assert.Equal(&H60, Bytes(5))
+        Assert.True(Result.IsExperimentalIndicator)
+        Assert.False(Result.IsUnsynchronisation)
+        With Result.ID3v2ExtendedHeader
+            Assert.Equal(10L, .ExtendedHeaderSize)
+            Assert.Equal(200L, .SizeOfPadding)
+            ' zlib's CRC-32 of the TIT2 frame's 16 bytes.
+            Assert.Equal({CByte(&H12), CByte(&HC1), CByte(&H8F), CByte(&HC8)}, .TotalFrameCRC)
+        End With
+        Assert.Equal(Tag.ID3v2ExtendedHeader.TotalFrameCRC, Result.ID3v2ExtendedHeader.TotalFrameCRC)
+        Assert.Equal("Song", CType(Result.ID3v2Frames.Single(), TitleOrSongnameOrContentDescription).Information)
+        Assert.Equal(200, Result.Padding)
+        Assert.Equal({CByte(&HFF), CByte(&HFB), CByte(9)}, CType(Result.AudioData, MemoryStream).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub UnsynchronisedTagHidesFalseSyncsAndReadsBackTheSame()
+        Dim Tag As New ID3v2Tag(New MemoryStream())
+        Tag.IsUnsynchronisation = True
+        Tag.ID3v2Frames.Add(New UserDefinedTextInformationFrame With {.Description = "a", .Value = ChrW(&HFF) & ChrW(&HE0) & ChrW(&HFF)})
+
+        Dim Bytes = Write(Tag)
+        Dim Result = ID3v2TagReaderTests.Read(Bytes)
+
+        ' FF E0 and FF 00 (the value's terminator) each get a $00 between them.
+        Assert.Equal({CByte(&HFF), CByte(0), CByte(&HE0), CByte(&HFF), CByte(0), CByte(0)}, Bytes.Skip(Bytes.Length - 6).ToArray())
+        Assert.Equal(Bytes.Length - 10, Result.ID3v2Size)
+        Assert.True(Result.IsUnsynchronisation)
+        Assert.Equal(ChrW(&HFF) & ChrW(&HE0) & ChrW(&HFF), CType(Result.ID3v2Frames.Single(), UserDefinedTextInformationFrame).Value)
+    End Sub
+
+End Class
