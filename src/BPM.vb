@@ -8,12 +8,10 @@ Public Class BPM
 		MyBase.New("TBPM")
 	End Sub
 
-	''' <summary> テキスト エンコーディング </summary>
-	Private _TextEncoding As TextEncoding = TextEncoding.ISO_8859_1
 	''' <summary> Get/Set: テキスト エンコーディング<br/>----------- </summary>
 	Public Shadows Property TextEncoding() As TextEncoding
 		Get
-			Return _TextEncoding
+			Return MyBase.TextEncoding
 		End Get
 		Set(ByVal value As TextEncoding)
 			' Shadows hides the base setter, so this check runs only through a BPM reference;
@@ -21,17 +19,15 @@ Public Class BPM
 			If value <> TextEncoding.ISO_8859_1 Then
 				Throw New ID3v2Exception("数字文字列はすべて、必ず ISO-8859-1 でエンコードされなければいけません")
 			Else
-				_TextEncoding = value
+				MyBase.TextEncoding = value
 			End If
 		End Set
 	End Property
 
-	''' <summary> テキスト情報 </summary>
-	Private _Information As String = ""
 	''' <summary> Get/Set: テキスト情報<br/>----------- </summary>
 	Public Shadows Property Information() As String
 		Get
-			Return _Information
+			Return MyBase.Information
 		End Get
 		Set(ByVal value As String)
 			' Digits only, so "", "120" pass and "120.5" fails; a Nothing value makes
@@ -39,7 +35,7 @@ Public Class BPM
 			If Not Regex.IsMatch(value, "^[0-9]*$") Then
 				Throw New ID3v2Exception("「一分間の拍数」フレームの「情報」は、数字文字列でなければなりません")
 			Else
-				_Information = value
+				MyBase.Information = value
 			End If
 		End Set
 	End Property

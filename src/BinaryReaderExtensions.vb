@@ -27,12 +27,16 @@ Friend Module BinaryReaderExtensions
     End Function
 
     ''' <summary>
-    ''' Reads a counter that fills the rest of the frame and returns it as decimal text. Bodies
-    ''' longer than 4 bytes raise ID3v2Exception.
+    ''' Reads a counter that fills the rest of the frame and returns it as decimal text; no
+    ''' bytes give "". Bodies longer than 4 bytes raise ID3v2Exception.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()> _
     Public Function ReadCounter(_BinaryReader As BinaryReader) As String
         Dim readBytes As Byte() = _BinaryReader.ReadBytesToEnd()
+
+        If readBytes.Length = 0 Then
+            Return ""
+        End If
 
         If readBytes.Length > 4 Then
             Throw New ID3v2Exception("カウンタの長さが４バイトを超えるフレームには対応していません")
@@ -129,31 +133,13 @@ Friend Module BinaryReaderExtensions
                 ' as UTF-16 little-endian (Encoding.Unicode).
                 _BinaryReader.ReadBytes(2)
 
-                Dim b As Byte
-                Dim jm As Boolean = False
-                Try
-                    b = _BinaryReader.ReadByte()
-
-                    ' The string ends at the first two zero bytes in a row. A single zero byte
-                    ' is kept only when a non-zero byte follows it.
-                    While Not (jm And b = 0)
-                        If jm Then
-                            If Not b = 0 Then
-                                TextString.Add(0)
-                                TextString.Add(b)
-
-                                jm = False
-                            End If
-                        ElseIf b = 0 Then
-                            jm = True 'Set Before Marker
-                        Else
-                            TextString.Add(b)
-                        End If
-                        b = _BinaryReader.ReadByte()
-                    End While
-
-                Catch ex As EndOfStreamException
-                End Try
+                ' The string ends at the first two-byte unit of $00 $00, or at the end of the
+                ' stream.
+                Dim u As Byte() = _BinaryReader.ReadBytes(2)
+                While u.Length = 2 AndAlso Not (u(0) = 0 AndAlso u(1) = 0)
+                    TextString.AddRange(u)
+                    u = _BinaryReader.ReadBytes(2)
+                End While
 
                 Return Encoding.Unicode.GetString(TextString.ToArray())
 

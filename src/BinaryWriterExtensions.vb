@@ -96,8 +96,12 @@ Friend Module BinaryWriterExtensions
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()> _
     Public Sub WriteCounter(_BinaryWriter As BinaryWriter, _Counter As String)
-        ' UInteger.Parse throws on empty, non-numeric or over-range text. Exactly 4 bytes are
-        ' written, the most ReadCounter accepts: "1000" gives 00 00 03 E8.
+        ' An empty counter writes no bytes. UInteger.Parse throws on non-numeric or over-range
+        ' text. Otherwise exactly 4 bytes are written, the most ReadCounter accepts: "1000"
+        ' gives 00 00 03 E8.
+        If _Counter = "" Then
+            Return
+        End If
         Dim uint32BE As UInteger = UInteger.Parse(_Counter)
         Dim b As Byte() = BitConverter.GetBytes(uint32BE)
         Array.Reverse(b)
@@ -211,6 +215,17 @@ Friend Module BinaryWriterExtensions
         End Select
 
         _BinaryWriter.Write(eb)
+    End Sub
+
+    ''' <summary>
+    ''' 整数を２バイトのビッグ・エンディアンでバイナリ・ライターに書き込みます。
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension()> _
+    Public Sub WriteIntegerToUInt16BE(_BinaryWriter As BinaryWriter, _Integer As Integer)
+        ' The counterpart of ReadUInt16BEToInteger: 256 gives 01 00.
+        Dim b As Byte() = BitConverter.GetBytes(CUShort(_Integer))
+        Array.Reverse(b)
+        _BinaryWriter.Write(b)
     End Sub
 
     ''' <summary>

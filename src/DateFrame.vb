@@ -8,12 +8,10 @@ Public Class DateFrame
 		MyBase.New("TDAT")
 	End Sub
 
-	''' <summary> テキスト エンコーディング </summary>
-	Private _TextEncoding As TextEncoding = TextEncoding.ISO_8859_1
 	''' <summary> Get/Set: テキスト エンコーディング<br/>----------- </summary>
 	Public Shadows Property TextEncoding() As TextEncoding
 		Get
-			Return _TextEncoding
+			Return MyBase.TextEncoding
 		End Get
 		Set(ByVal value As TextEncoding)
 			' Applies only through a DateFrame reference, because of Shadows; a rejected
@@ -21,17 +19,15 @@ Public Class DateFrame
 			If value <> TextEncoding.ISO_8859_1 Then
 				Throw New ID3v2Exception("数字文字列はすべて、必ず ISO-8859-1 でエンコードされなければいけません")
 			Else
-				_TextEncoding = value
+				MyBase.TextEncoding = value
 			End If
 		End Set
 	End Property
 
-	''' <summary> テキスト情報 </summary>
-	Private _Information As String = ""
 	''' <summary> Get/Set: テキスト情報<br/>----------- </summary>
 	Public Shadows Property Information() As String
 		Get
-			Return _Information
+			Return MyBase.Information
 		End Get
 		Set(ByVal value As String)
 			' Exactly four digits: "0101" passes, while "101" and "01/01" fail; the digits are
@@ -39,7 +35,7 @@ Public Class DateFrame
 			If Not Regex.IsMatch(value, "^[0-9]{4}$") Then
 				Throw New ID3v2Exception("「日付」フレームの「情報」は、数字文字列かつ４文字でなければなりません")
 			Else
-				_Information = value
+				MyBase.Information = value
 			End If
 		End Set
 	End Property

@@ -147,7 +147,7 @@ Friend Class UniqueFileIdentifierOperation
         Dim FieldStream As New MemoryStream
         Dim Writer As BinaryWriter = New BinaryWriter(FieldStream)
 
-        Writer.Write(_Object.OwnerIdentifier)
+        BinaryWriterExtensions.Write(Writer, _Object.OwnerIdentifier)
         Writer.Write(_Object.Identifier)
 
         Return FieldStream

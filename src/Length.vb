@@ -12,12 +12,10 @@ Public Class Length
 		IsFileAlterPreservation = True
 	End Sub
 
-	''' <summary> テキスト エンコーディング </summary>
-	Private _TextEncoding As TextEncoding = TextEncoding.ISO_8859_1
 	''' <summary> Get/Set: テキスト エンコーディング<br/>----------- </summary>
 	Public Shadows Property TextEncoding() As TextEncoding
 		Get
-			Return _TextEncoding
+			Return MyBase.TextEncoding
 		End Get
 		Set(ByVal value As TextEncoding)
 			' Because of Shadows, this check applies only through a Length reference; any
@@ -25,17 +23,15 @@ Public Class Length
 			If value <> TextEncoding.ISO_8859_1 Then
 				Throw New ID3v2Exception("数字文字列はすべて、必ず ISO-8859-1 でエンコードされなければいけません")
 			Else
-				_TextEncoding = value
+				MyBase.TextEncoding = value
 			End If
 		End Set
 	End Property
 
-	''' <summary> テキスト情報 </summary>
-	Private _Information As String = ""
 	''' <summary> Get/Set: テキスト情報<br/>----------- </summary>
 	Public Shadows Property Information() As String
 		Get
-			Return _Information
+			Return MyBase.Information
 		End Get
 		Set(ByVal value As String)
 			' Digits only: "", "215000" pass, while "3:35" fails; a failed check leaves the
@@ -43,7 +39,7 @@ Public Class Length
 			If Not Regex.IsMatch(value, "^[0-9]*$") Then
 				Throw New ID3v2Exception("「長さ」フレームの「情報」は、数字文字列でなければなりません")
 			Else
-				_Information = value
+				MyBase.Information = value
 			End If
 		End Set
 	End Property

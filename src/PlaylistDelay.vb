@@ -9,12 +9,10 @@ Public Class PlaylistDelay
 		MyBase.New("TDLY")
 	End Sub
 
-	''' <summary> テキスト エンコーディング </summary>
-	Private _TextEncoding As TextEncoding = TextEncoding.ISO_8859_1
 	''' <summary> Get/Set: テキスト エンコーディング<br/>----------- </summary>
 	Public Shadows Property TextEncoding() As TextEncoding
 		Get
-			Return _TextEncoding
+			Return MyBase.TextEncoding
 		End Get
 		Set(ByVal value As TextEncoding)
 			' Because of Shadows, this check applies only through a PlaylistDelay reference;
@@ -22,17 +20,15 @@ Public Class PlaylistDelay
 			If value <> TextEncoding.ISO_8859_1 Then
 				Throw New ID3v2Exception("数字文字列はすべて、必ず ISO-8859-1 でエンコードされなければいけません")
 			Else
-				_TextEncoding = value
+				MyBase.TextEncoding = value
 			End If
 		End Set
 	End Property
 
-	''' <summary> テキスト情報 </summary>
-	Private _Information As String = ""
 	''' <summary> Get/Set: テキスト情報<br/>----------- </summary>
 	Public Shadows Property Information() As String
 		Get
-			Return _Information
+			Return MyBase.Information
 		End Get
 		Set(ByVal value As String)
 			' Digits only: "" and "500" pass, while "-500" and "0.5" fail and keep the old
@@ -40,7 +36,7 @@ Public Class PlaylistDelay
 			If Not Regex.IsMatch(value, "^[0-9]*$") Then
 				Throw New ID3v2Exception("「プレイリスト遅延時間」フレームの「情報」は、数字文字列でなければなりません")
 			Else
-				_Information = value
+				MyBase.Information = value
 			End If
 		End Set
 	End Property

@@ -8,12 +8,10 @@ Public Class Time
 		MyBase.New("TIME")
 	End Sub
 
-	''' <summary> テキスト エンコーディング </summary>
-	Private _TextEncoding As TextEncoding = TextEncoding.ISO_8859_1
 	''' <summary> Get/Set: テキスト エンコーディング<br/>----------- </summary>
 	Public Shadows Property TextEncoding() As TextEncoding
 		Get
-			Return _TextEncoding
+			Return MyBase.TextEncoding
 		End Get
 		Set(ByVal value As TextEncoding)
 			' Because of Shadows, this check applies only through a Time reference; any other
@@ -21,17 +19,15 @@ Public Class Time
 			If value <> TextEncoding.ISO_8859_1 Then
 				Throw New ID3v2Exception("数字文字列はすべて、必ず ISO-8859-1 でエンコードされなければいけません")
 			Else
-				_TextEncoding = value
+				MyBase.TextEncoding = value
 			End If
 		End Set
 	End Property
 
-	''' <summary> テキスト情報 </summary>
-	Private _Information As String = ""
 	''' <summary> Get/Set: テキスト情報<br/>----------- </summary>
 	Public Shadows Property Information() As String
 		Get
-			Return _Information
+			Return MyBase.Information
 		End Get
 		Set(ByVal value As String)
 			' Exactly four digits: "2359" passes, while "23:59" and "959" fail; "9999" passes
@@ -39,7 +35,7 @@ Public Class Time
 			If Not Regex.IsMatch(value, "^[0-9]{4}$") Then
 				Throw New ID3v2Exception("「時間」フレームの「情報」は、数字文字列かつ４文字でなければなりません")
 			Else
-				_Information = value
+				MyBase.Information = value
 			End If
 		End Set
 	End Property

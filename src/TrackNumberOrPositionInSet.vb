@@ -8,12 +8,10 @@ Public Class TrackNumberOrPositionInSet
 		MyBase.New("TRCK")
 	End Sub
 
-	''' <summary> テキスト エンコーディング </summary>
-	Private _TextEncoding As TextEncoding = TextEncoding.ISO_8859_1
 	''' <summary> Get/Set: テキスト エンコーディング<br/>----------- </summary>
 	Public Shadows Property TextEncoding() As TextEncoding
 		Get
-			Return _TextEncoding
+			Return MyBase.TextEncoding
 		End Get
 		Set(ByVal value As TextEncoding)
 			' Because of Shadows, this check applies only through a TrackNumberOrPositionInSet
@@ -21,17 +19,15 @@ Public Class TrackNumberOrPositionInSet
 			If value <> TextEncoding.ISO_8859_1 Then
 				Throw New ID3v2Exception("数字文字列はすべて、必ず ISO-8859-1 でエンコードされなければいけません")
 			Else
-				_TextEncoding = value
+				MyBase.TextEncoding = value
 			End If
 		End Set
 	End Property
 
-	''' <summary> テキスト情報 </summary>
-	Private _Information As String = ""
 	''' <summary> Get/Set: テキスト情報<br/>----------- </summary>
 	Public Shadows Property Information() As String
 		Get
-			Return _Information
+			Return MyBase.Information
 		End Get
 		Set(ByVal value As String)
 			' Bare digits or digits/digits: "", "5" and "5/14" pass, while "5/" and "/14"
@@ -39,7 +35,7 @@ Public Class TrackNumberOrPositionInSet
 			If Not Regex.IsMatch(value, "^([0-9]*|[0-9]+/[0-9]+)$") Then
 				Throw New ID3v2Exception("「トラックの番号／セット中の位置」フレームの「情報」は、以下の形式でなければなりません。< トラックの番号（数字文字列） > または < トラックの番号（数字文字列） >/< 総トラック数（数字文字列） >")
 			Else
-				_Information = value
+				MyBase.Information = value
 			End If
 		End Set
 	End Property

@@ -122,7 +122,7 @@ Friend Class URLLinkFramesOperation
 		With CType(ID3v2Frame, URLLinkFrames)
 			Dim _Field As New MemoryStream()
 			Dim _Writer As New BinaryWriter(_Field)
-			_Writer.Write(.URL)
+			BinaryWriterExtensions.Write(_Writer, .URL)
 			Return _Field
 		End With
 	End Function
@@ -213,7 +213,7 @@ Friend Class UserDefinedURLLinkFrameOperation
 			_Writer.Write(.Description, _TextEncoding)
 			' Written without _TextEncoding, matching the ReadTextString used for the URL in
 			' ReadField.
-			_Writer.Write(.URL)
+			BinaryWriterExtensions.Write(_Writer, .URL)
 			Return _Field
 		End With
 	End Function
@@ -371,7 +371,7 @@ Friend Class UnsychronisedLyricsOrTextTranscriptionOperation
 			Dim _Writer As New BinaryWriter(_Field)
 			Dim _TextEncoding As TextEncoding = .TextEncoding
 			_Writer.Write(CByte(_TextEncoding))
-			_Writer.Write(.Language)
+			_Writer.WriteLanguage(.Language)
 			_Writer.Write(.ContentDescriptor, _TextEncoding)
 			_Writer.Write(.LyricsOrText, _TextEncoding)
 			Return _Field
@@ -528,8 +528,8 @@ Friend Class ReverbOperation
 		With CType(ID3v2Frame, Reverb)
 			Dim _Field As New MemoryStream()
 			Dim _Writer As New BinaryWriter(_Field)
-			_Writer.Write(.ReverbLeft)
-			_Writer.Write(.ReverbRight)
+			_Writer.WriteIntegerToUInt16BE(.ReverbLeft)
+			_Writer.WriteIntegerToUInt16BE(.ReverbRight)
 			_Writer.Write(.ReverbBouncesLeft)
 			_Writer.Write(.ReverbBouncesRight)
 			_Writer.Write(.ReverbFeedbackLeftToLeft)
@@ -573,7 +573,7 @@ Friend Class AttachedPictureOperation
 			Dim _Writer As New BinaryWriter(_Field)
 			Dim _TextEncoding As TextEncoding = .TextEncoding
 			_Writer.Write(CByte(_TextEncoding))
-			_Writer.Write(.MIMEType)
+			BinaryWriterExtensions.Write(_Writer, .MIMEType)
 			_Writer.Write(CByte(.PictureType))
 			_Writer.Write(.Description, _TextEncoding)
 			_Writer.Write(.PictureData)
@@ -610,7 +610,7 @@ Friend Class GeneralEncapsulatedObjectOperation
 			Dim _Writer As New BinaryWriter(_Field)
 			Dim _TextEncoding As TextEncoding = .TextEncoding
 			_Writer.Write(CByte(_TextEncoding))
-			_Writer.Write(.MIMEType)
+			BinaryWriterExtensions.Write(_Writer, .MIMEType)
 			_Writer.Write(.Filename, _TextEncoding)
 			_Writer.Write(.ContentDescription, _TextEncoding)
 			_Writer.Write(.EncapsulatedObject)
@@ -665,7 +665,7 @@ Friend Class PopularimeterOperation
 		With CType(ID3v2Frame, Popularimeter)
 			Dim _Field As New MemoryStream()
 			Dim _Writer As New BinaryWriter(_Field)
-			_Writer.Write(.EmailToUser)
+			BinaryWriterExtensions.Write(_Writer, .EmailToUser)
 			_Writer.Write(.Rating)
 			_Writer.WriteCounter(.Counter)
 			Return _Field
@@ -729,8 +729,8 @@ Friend Class OwnershipFrameOperation
 			Dim _Writer As New BinaryWriter(_Field)
 			Dim _TextEncoding As TextEncoding = .TextEncoding
 			_Writer.Write(CByte(_TextEncoding))
-			_Writer.Write(.PricePayed)
-			_Writer.Write(.DateOfPurch)
+			BinaryWriterExtensions.Write(_Writer, .PricePayed)
+			BinaryWriterExtensions.Write(_Writer, .DateOfPurch)
 			_Writer.Write(.Seller, _TextEncoding)
 			Return _Field
 		End With
@@ -770,15 +770,15 @@ Friend Class CommercialFrameOperation
 			Dim _Writer As New BinaryWriter(_Field)
 			Dim _TextEncoding As TextEncoding = .TextEncoding
 			_Writer.Write(CByte(_TextEncoding))
-			_Writer.Write(.PriceString)
-			_Writer.Write(.ValidUntil)
-			_Writer.Write(.ContactURL)
+			BinaryWriterExtensions.Write(_Writer, .PriceString)
+			BinaryWriterExtensions.Write(_Writer, .ValidUntil)
+			BinaryWriterExtensions.Write(_Writer, .ContactURL)
 			' One byte, placed between the contact URL and the seller name exactly as ReadField
 			' expects.
 			_Writer.Write(.ReceivedAs)
 			_Writer.Write(.NameOfSeller, _TextEncoding)
 			_Writer.Write(.Description, _TextEncoding)
-			_Writer.Write(.PictureMIMEType)
+			BinaryWriterExtensions.Write(_Writer, .PictureMIMEType)
 			_Writer.Write(.SellerLogo)
 			Return _Field
 		End With
@@ -806,7 +806,7 @@ Friend Class EncryptionMethodRegistrationOperation
 		With CType(ID3v2Frame, EncryptionMethodRegistration)
 			Dim _Field As New MemoryStream()
 			Dim _Writer As New BinaryWriter(_Field)
-			_Writer.Write(.OwnerIdentifier)
+			BinaryWriterExtensions.Write(_Writer, .OwnerIdentifier)
 			_Writer.Write(.MethodSymbol)
 			' The encryption data takes all remaining bytes on read, so it must be written last.
 			_Writer.Write(.EncryptionData)

@@ -28,4 +28,74 @@ Public Class FrameOperationTests
         Assert.Equal({CByte(&H40), CByte(0)}, Bytes.Skip(8).Take(2).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub URLsAndOtherLatinStringsEndInAZeroByte()
+        Dim Bytes = ID3v2FrameOperationFactory.Create("WOAR").Create(New OfficialArtistOrPerformerWebpage With {.URL = "http://a"}).ToArray()
+        Assert.Equal({CByte(&H68), CByte(&H74), CByte(&H74), CByte(&H70), CByte(&H3A), CByte(&H2F), CByte(&H2F), CByte(&H61), CByte(0)}, Bytes.Skip(10).ToArray())
+
+        Dim Commercial As New CommercialFrame With {.PriceString = "EUR5", .ValidUntil = "20270101", .ContactURL = "http://c", .ReceivedAs = 2, .NameOfSeller = "Shop", .PictureMIMEType = "image/png"}
+        Commercial.SellerLogo.AddRange({CByte(7), CByte(0)})
+        Dim Read = RoundTrip(Commercial)
+        Assert.Equal("EUR5", Read.PriceString)
+        Assert.Equal("20270101", Read.ValidUntil)
+        Assert.Equal("http://c", Read.ContactURL)
+        Assert.Equal(2, Read.ReceivedAs)
+        Assert.Equal("Shop", Read.NameOfSeller)
+        Assert.Equal("image/png", Read.PictureMIMEType)
+        Assert.Equal({CByte(7), CByte(0)}, Read.SellerLogo)
+    End Sub
+
+    <Fact>
+    Public Sub LyricsKeepTheirLanguage()
+        Dim Read = RoundTrip(New UnsychronisedLyricsOrTextTranscription With {.Language = "eng", .ContentDescriptor = "d", .LyricsOrText = "la la"})
+
+        Assert.Equal("eng", Read.Language)
+        Assert.Equal("d", Read.ContentDescriptor)
+        Assert.Equal("la la", Read.LyricsOrText)
+    End Sub
+
+    <Fact>
+    Public Sub ReverbKeepsItsTwoByteValuesAndThoseAfterThem()
+        Dim Bytes = ID3v2FrameOperationFactory.Create("RVRB").Create(New Reverb With {.ReverbLeft = 300, .ReverbRight = 2, .PremixRightToLeft = 9}).ToArray()
+        Assert.Equal(12, Bytes.Length - 10)
+
+        Dim Read = RoundTrip(New Reverb With {.ReverbLeft = 300, .ReverbRight = 2, .PremixRightToLeft = 9})
+        Assert.Equal(300, Read.ReverbLeft)
+        Assert.Equal(2, Read.ReverbRight)
+        Assert.Equal(9, Read.PremixRightToLeft)
+    End Sub
+
+    <Fact>
+    Public Sub NumericTextFramesKeepTheCheckedValue()
+        Dim Read As Year = RoundTrip(New Year With {.Information = "1999"})
+
+        Assert.Equal("1999", Read.Information)
+        Assert.Equal("1999", CType(Read, TextInformationFrame).Information)
+        Assert.Throws(Of ID3v2Exception)(Sub() Read.Information = "99")
+        Assert.Throws(Of ID3v2Exception)(Sub() Read.TextEncoding = TextEncoding.Unicode)
+        Assert.Equal("1999", Read.Information)
+    End Sub
+
+    <Fact>
+    Public Sub UnicodeTextIsReadInTwoByteUnits()
+        ' "a" and U+0100 give 61 00 00 01: a $00 $00 pair that is no terminator.
+        Dim Read = RoundTrip(New UserDefinedTextInformationFrame With {.TextEncoding = TextEncoding.Unicode, .Description = "a" & ChrW(&H100), .Value = "Hello"})
+
+        Assert.Equal(TextEncoding.Unicode, Read.TextEncoding)
+        Assert.Equal("a" & ChrW(&H100), Read.Description)
+        Assert.Equal("Hello", Read.Value)
+    End Sub
+
+    <Fact>
+    Public Sub PopularimeterWithAndWithoutACounter()
+        Dim Read = RoundTrip(New Popularimeter With {.EmailToUser = "a@b", .Rating = 5, .Counter = "1000"})
+        Assert.Equal("a@b", Read.EmailToUser)
+        Assert.Equal(5, Read.Rating)
+        Assert.Equal("1000", Read.Counter)
+
+        Dim Bytes = ID3v2FrameOperationFactory.Create("POPM").Create(New Popularimeter With {.EmailToUser = "a@b", .Rating = 5}).ToArray()
+        Assert.Equal(5, Bytes.Length - 10)
+        Assert.Equal("", RoundTrip(New Popularimeter With {.EmailToUser = "a@b", .Rating = 5}).Counter)
+    End Sub
+
 End Class
