@@ -233,6 +233,10 @@ Friend Module BinaryWriterExtensions
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()> _
     Public Sub WriteIntegerToUInt24BE(_BinaryWriter As BinaryWriter, _Integer As Integer)
-
+        ' The counterpart of ReadUInt24BEToInteger: the low three bytes, highest first, so
+        ' 65536 gives 01 00 00.
+        Dim b As Byte() = BitConverter.GetBytes(_Integer)
+        Array.Reverse(b)
+        _BinaryWriter.Write(b, 1, 3)
     End Sub
 End Module 'BinaryWriterExtensions

@@ -79,6 +79,9 @@ Friend Class ID3v2FrameOperationFactory
             Case "ENCR" : Create = New EncryptionMethodRegistrationOperation()
             Case "GRID" : Create = New GroupIdentificationRegistrationOperation()
             Case "PRIV" : Create = New PrivateFrameOperation()
+            Case "RBUF" : Create = New RecommendedBufferSizeOperation()
+            Case "AENC" : Create = New AudioEncryptionOperation()
+            Case "LINK" : Create = New LinkedInformationOperation()
             ' The Else branch means Create never returns Nothing, and unknown frames keep
             ' their ID.
             Case Else : Create = New UndeclaredID3v2FrameOperation(_FrameID)

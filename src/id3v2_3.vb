@@ -814,3 +814,92 @@ Friend Class EncryptionMethodRegistrationOperation
 		End With
 	End Function
 End Class
+
+Friend Class RecommendedBufferSizeOperation
+	Inherits ID3v2FrameOperation
+	Public Sub New()
+		MyBase.New(New RecommendedBufferSize())
+	End Sub
+
+	Protected Overrides Sub ReadField(ByVal _Field As MemoryStream)
+		Dim _Reader As New BinaryReader(_Field)
+		With CType(ID3v2Frame, RecommendedBufferSize)
+			' Layout: 3-byte buffer size, one flag byte, then the 4-byte offset to the next tag.
+			.BufferSize = _Reader.ReadUInt24BEToInteger()
+			.EmbeddedInfoFlag = _Reader.ReadByte()
+			.OffsetToNextTag = _Reader.ReadOffsetToNextTag()
+		End With
+	End Sub
+
+	Protected Overrides Function WriteField() As MemoryStream
+		With CType(ID3v2Frame, RecommendedBufferSize)
+			Dim _Field As New MemoryStream()
+			Dim _Writer As New BinaryWriter(_Field)
+			_Writer.WriteIntegerToUInt24BE(.BufferSize)
+			_Writer.Write(.EmbeddedInfoFlag)
+			' The same bytes that ReadOffsetToNextTag turned into text.
+			_Writer.Write(EncodingEx.Convert(System.Text.Encoding.Default, System.Text.Encoding.ASCII, .OffsetToNextTag))
+			Return _Field
+		End With
+	End Function
+End Class
+
+Friend Class AudioEncryptionOperation
+	Inherits ID3v2FrameOperation
+	Public Sub New()
+		MyBase.New(New AudioEncryption())
+	End Sub
+
+	Protected Overrides Sub ReadField(ByVal _Field As MemoryStream)
+		Dim _Reader As New BinaryReader(_Field)
+		With CType(ID3v2Frame, AudioEncryption)
+			' Layout: owner identifier string, 2-byte preview start and length, then the
+			' encryption info to the end of the body.
+			.OwnerIdentifier = _Reader.ReadTextString()
+			.PreviewStart = _Reader.ReadUInt16BEToInteger()
+			.PreviewLength = _Reader.ReadUInt16BEToInteger()
+			.EncryptionInfo.AddRange(_Reader.ReadBytesToEnd())
+		End With
+	End Sub
+
+	Protected Overrides Function WriteField() As MemoryStream
+		With CType(ID3v2Frame, AudioEncryption)
+			Dim _Field As New MemoryStream()
+			Dim _Writer As New BinaryWriter(_Field)
+			BinaryWriterExtensions.Write(_Writer, .OwnerIdentifier)
+			_Writer.WriteIntegerToUInt16BE(.PreviewStart)
+			_Writer.WriteIntegerToUInt16BE(.PreviewLength)
+			_Writer.Write(.EncryptionInfo)
+			Return _Field
+		End With
+	End Function
+End Class
+
+Friend Class LinkedInformationOperation
+	Inherits ID3v2FrameOperation
+	Public Sub New()
+		MyBase.New(New LinkedInformation())
+	End Sub
+
+	Protected Overrides Sub ReadField(ByVal _Field As MemoryStream)
+		Dim _Reader As New BinaryReader(_Field)
+		With CType(ID3v2Frame, LinkedInformation)
+			' Layout: 3-byte frame identifier, URL string, then ID and additional data as
+			' ISO-8859-1 text to the end of the body.
+			.FrameIdentifier = EncodingEx.Convert(System.Text.Encoding.ASCII, System.Text.Encoding.Default, _Reader.ReadBytes(3))
+			.URL = _Reader.ReadTextString()
+			.IDAndAdditionalData = System.Text.Encoding.GetEncoding("iso-8859-1").GetString(_Reader.ReadBytesToEnd())
+		End With
+	End Sub
+
+	Protected Overrides Function WriteField() As MemoryStream
+		With CType(ID3v2Frame, LinkedInformation)
+			Dim _Field As New MemoryStream()
+			Dim _Writer As New BinaryWriter(_Field)
+			_Writer.Write(EncodingEx.Convert(System.Text.Encoding.Default, System.Text.Encoding.ASCII, .FrameIdentifier))
+			BinaryWriterExtensions.Write(_Writer, .URL)
+			_Writer.Write(System.Text.Encoding.GetEncoding("iso-8859-1").GetBytes(.IDAndAdditionalData))
+			Return _Field
+		End With
+	End Function
+End Class

@@ -98,4 +98,25 @@ Public Class FrameOperationTests
         Assert.Equal("", RoundTrip(New Popularimeter With {.EmailToUser = "a@b", .Rating = 5}).Counter)
     End Sub
 
+    <Fact>
+    Public Sub BufferSizeEncryptionAndLinkFramesRoundTrip()
+        Dim Buffer = RoundTrip(New RecommendedBufferSize With {.BufferSize = &H10203, .EmbeddedInfoFlag = 1, .OffsetToNextTag = ChrW(0) & ChrW(0) & ChrW(&H10) & ChrW(0)})
+        Assert.Equal(&H10203, Buffer.BufferSize)
+        Assert.Equal(1, Buffer.EmbeddedInfoFlag)
+        Assert.Equal(ChrW(0) & ChrW(0) & ChrW(&H10) & ChrW(0), Buffer.OffsetToNextTag)
+
+        Dim Encryption As New AudioEncryption With {.OwnerIdentifier = "owner", .PreviewStart = 300, .PreviewLength = 2}
+        Encryption.EncryptionInfo.AddRange({CByte(0), CByte(9)})
+        Dim ReadEncryption = RoundTrip(Encryption)
+        Assert.Equal("owner", ReadEncryption.OwnerIdentifier)
+        Assert.Equal(300, ReadEncryption.PreviewStart)
+        Assert.Equal(2, ReadEncryption.PreviewLength)
+        Assert.Equal({CByte(0), CByte(9)}, ReadEncryption.EncryptionInfo)
+
+        Dim Link = RoundTrip(New LinkedInformation With {.FrameIdentifier = "COM", .URL = "http://l", .IDAndAdditionalData = "eng"})
+        Assert.Equal("COM", Link.FrameIdentifier)
+        Assert.Equal("http://l", Link.URL)
+        Assert.Equal("eng", Link.IDAndAdditionalData)
+    End Sub
+
 End Class
