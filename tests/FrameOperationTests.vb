@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.IO
 Imports Xunit
 
@@ -32,6 +33,10 @@ Public Class FrameOperationTests
     Public Sub URLsAndOtherLatinStringsEndInAZeroByte()
         Dim Bytes = ID3v2FrameOperationFactory.Create("WOAR").Create(New OfficialArtistOrPerformerWebpage With {.URL = "http://a"}).ToArray()
         Assert.Equal({CByte(&H68), CByte(&H74), CByte(&H74), CByte(&H70), CByte(&H3A), CByte(&H2F), CByte(&H2F), CByte(&H61), CByte(0)}, Bytes.Skip(10).ToArray())
+
+        Dim UserURL = RoundTrip(New UserDefinedURLLinkFrame With {.TextEncoding = TextEncoding.Unicode, .Description = "Shop", .URL = "http://s"})
+        Assert.Equal("Shop", UserURL.Description)
+        Assert.Equal("http://s", UserURL.URL)
 
         Dim Commercial As New CommercialFrame With {.PriceString = "EUR5", .ValidUntil = "20270101", .ContactURL = "http://c", .ReceivedAs = 2, .NameOfSeller = "Shop", .PictureMIMEType = "image/png"}
         Commercial.SellerLogo.AddRange({CByte(7), CByte(0)})
@@ -117,6 +122,57 @@ Public Class FrameOperationTests
         Assert.Equal("COM", Link.FrameIdentifier)
         Assert.Equal("http://l", Link.URL)
         Assert.Equal("eng", Link.IDAndAdditionalData)
+    End Sub
+
+    <Fact>
+    Public Sub OwnershipObjectFileIdentifierAndEncryptionFramesRoundTrip()
+        Dim Ownership = RoundTrip(New OwnershipFrame With {.PricePayed = "USD1", .DateOfPurch = "20261215", .Seller = "Shop"})
+        Assert.Equal("USD1", Ownership.PricePayed)
+        Assert.Equal("20261215", Ownership.DateOfPurch)
+        Assert.Equal("Shop", Ownership.Seller)
+
+        Dim EncapsulatedObject As New GeneralEncapsulatedObject With {.MIMEType = "text/plain", .Filename = "a.txt", .ContentDescription = "d"}
+        EncapsulatedObject.EncapsulatedObject.AddRange({CByte(&H61), CByte(0)})
+        Dim ReadObject = RoundTrip(EncapsulatedObject)
+        Assert.Equal("text/plain", ReadObject.MIMEType)
+        Assert.Equal("a.txt", ReadObject.Filename)
+        Assert.Equal("d", ReadObject.ContentDescription)
+        Assert.Equal({CByte(&H61), CByte(0)}, ReadObject.EncapsulatedObject)
+
+        Dim FileIdentifier = RoundTrip(New UniqueFileIdentifier With {.OwnerIdentifier = "http://o", .Identifier = {CByte(1), CByte(2)}})
+        Assert.Equal("http://o", FileIdentifier.OwnerIdentifier)
+        Assert.Equal({CByte(1), CByte(2)}, FileIdentifier.Identifier)
+
+        Dim Encryption = RoundTrip(New EncryptionMethodRegistration With {.OwnerIdentifier = "http://e", .MethodSymbol = &H80})
+        Assert.Equal("http://e", Encryption.OwnerIdentifier)
+        Assert.Equal(&H80, Encryption.MethodSymbol)
+    End Sub
+
+    <Fact>
+    Public Sub AttachedPictureKeepsItsImage()
+        Dim Png As New MemoryStream()
+        Using Bitmap As New Bitmap(3, 2)
+            Bitmap.SetPixel(2, 1, Color.Red)
+            Bitmap.Save(Png, Imaging.ImageFormat.Png)
+        End Using
+
+        Dim Read = RoundTrip(New AttachedPicture With {.MIMEType = "image/png", .PictureType = PictureType.CoverFront, .Description = "front", .PictureData = Image.FromStream(Png)})
+
+        Assert.Equal("image/png", Read.MIMEType)
+        Assert.Equal(PictureType.CoverFront, Read.PictureType)
+        Assert.Equal("front", Read.Description)
+        Assert.Equal(3, Read.PictureData.Width)
+        Assert.Equal(2, Read.PictureData.Height)
+        Assert.Equal(Color.Red.ToArgb(), CType(Read.PictureData, Bitmap).GetPixel(2, 1).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub CountersRejectWhatTheyCannotHold()
+        Dim Counter As New PlayCounter
+        Assert.Throws(Of ID3v2Exception)(Sub() Counter.Counter = "-1")
+        Dim Header As New FrameHeader With {.FrameID = "PCNT", .Size = 5, .Flags = New BitArray(16)}
+        Assert.Throws(Of ID3v2Exception)(Function() ID3v2FrameOperationFactory.Create("PCNT").Create(Header, New MemoryStream(New Byte(4) {})))
+        Assert.Equal("258", RoundTrip(New PlayCounter With {.Counter = "258"}).Counter)
     End Sub
 
 End Class

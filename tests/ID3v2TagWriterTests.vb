@@ -55,4 +55,36 @@ Public Class ID3v2TagWriterTests
         Assert.Equal(ChrW(&HFF) & ChrW(&HE0) & ChrW(&HFF), CType(Result.ID3v2Frames.Single(), UserDefinedTextInformationFrame).Value)
     End Sub
 
+    <Fact>
+    Public Sub ReadTagIsWrittenBackByteForByteUnknownFramesIncluded()
+        Dim Body = ID3v2TagReaderTests.Frame("TIT2", {0, &H53, 0}).Concat(ID3v2TagReaderTests.Frame("TENC", {0, &H4D, 0}, &H80)) _
+            .Concat(ID3v2TagReaderTests.Frame("XYZW", {1, 2, 3})).Concat(ID3v2TagReaderTests.Frame("MCDI", {9, 8})).Concat(New Byte(4) {}).ToArray()
+        Dim Original = ID3v2TagReaderTests.Tag(0, Body).Concat({&HFF, &HFB, 7}).ToArray()
+
+        Assert.Equal(Original, Write(ID3v2TagReaderTests.Read(Original)))
+    End Sub
+
+    <Fact>
+    Public Sub EditedTagIsWrittenAsEdited()
+        Dim Tag As New ID3v2Tag(New MemoryStream())
+        Dim Album As New AlbumOrMovieOrShowTitle With {.Information = "A"}
+        Tag.ID3v2Frames.Add(New TitleOrSongnameOrContentDescription With {.Information = "T"})
+        Tag.ID3v2Frames.Add(Album)
+        Tag.ID3v2Frames.Insert(0, New LeadArtistsOrLeadPerformersOrSoloistsOrPerformingGroup With {.Information = "P"})
+        Album.Remove()
+        Tag.SetIsExtendedHeader(True)
+        Tag.ID3v2ExtendedHeader.IsCRCDataPresent = True
+        Tag.SetIsExtendedHeader(True)
+
+        Dim Result = ID3v2TagReaderTests.Read(Write(Tag))
+        Assert.Equal({"TPE1", "TIT2"}, Result.ID3v2Frames.Select(Function(Frame) Frame.FrameID))
+        Assert.True(Result.ID3v2ExtendedHeader.IsCRCDataPresent)
+
+        Tag.SetIsExtendedHeader(False)
+        Assert.Null(Tag.ID3v2ExtendedHeader)
+        Result = ID3v2TagReaderTests.Read(Write(Tag))
+        Assert.False(Result.IsExtendedHeader)
+        Assert.Equal(2, Result.ID3v2Frames.Count)
+    End Sub
+
 End Class
