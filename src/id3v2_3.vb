@@ -230,7 +230,13 @@ Friend Class InvolvedPeopleListOperation
         With CType(ID3v2Frame, InvolvedPeopleList)
             Dim _TextEncoding As TextEncoding = _Reader.ReadTextEncoding()
             .TextEncoding = _TextEncoding
-            .PeopleListStrings = _Reader.ReadTextStringAccordingToEncoding(_TextEncoding)
+            ' Every string of the body, each ended by its own $00 ($00 00 in Unicode), joined by
+            ' ChrW(0).
+            Dim _Strings As New List(Of String)()
+            Do
+                _Strings.Add(_Reader.ReadTextStringAccordingToEncoding(_TextEncoding))
+            Loop While _Field.Position < _Field.Length AndAlso _Strings.Last() IsNot Nothing
+            .PeopleListStrings = String.Join(ChrW(0), _Strings)
         End With
     End Sub
 
@@ -240,7 +246,9 @@ Friend Class InvolvedPeopleListOperation
             Dim _Writer As New BinaryWriter(_Field)
             Dim _TextEncoding As TextEncoding = .TextEncoding
             _Writer.Write(CByte(_TextEncoding))
-            _Writer.Write(.PeopleListStrings, _TextEncoding)
+            For Each _String As String In .PeopleListStrings.Split(ChrW(0))
+                _Writer.Write(_String, _TextEncoding)
+            Next
             Return _Field
         End With
     End Function
@@ -713,12 +721,13 @@ Friend Class OwnershipFrameOperation
 	Protected Overrides Sub ReadField(ByVal _Field As MemoryStream)
 		Dim _Reader As New BinaryReader(_Field)
 		With CType(ID3v2Frame, OwnershipFrame)
-			' Price and purchase date are read with ReadTextString, not the frame's encoding. Only
-			' Seller uses _TextEncoding, and WriteField matches that split.
+			' The price is read with ReadTextString and the purchase date as 8 ISO-8859-1 bytes with
+			' no $00, not in the frame's encoding. Only Seller uses _TextEncoding, and WriteField
+			' matches that split.
 			Dim _TextEncoding As TextEncoding = _Reader.ReadTextEncoding()
 			.TextEncoding = _TextEncoding
 			.PricePayed = _Reader.ReadTextString()
-			.DateOfPurch = _Reader.ReadTextString()
+			.DateOfPurch = System.Text.Encoding.GetEncoding("iso-8859-1").GetString(_Reader.ReadBytes(8))
 			.Seller = _Reader.ReadTextStringAccordingToEncoding(_TextEncoding)
 		End With
 	End Sub
@@ -730,7 +739,7 @@ Friend Class OwnershipFrameOperation
 			Dim _TextEncoding As TextEncoding = .TextEncoding
 			_Writer.Write(CByte(_TextEncoding))
 			BinaryWriterExtensions.Write(_Writer, .PricePayed)
-			BinaryWriterExtensions.Write(_Writer, .DateOfPurch)
+			_Writer.Write(System.Text.Encoding.GetEncoding("iso-8859-1").GetBytes(.DateOfPurch))
 			_Writer.Write(.Seller, _TextEncoding)
 			Return _Field
 		End With
@@ -746,13 +755,14 @@ Friend Class CommercialFrameOperation
 	Protected Overrides Sub ReadField(ByVal _Field As MemoryStream)
 		Dim _Reader As New BinaryReader(_Field)
 		With CType(ID3v2Frame, CommercialFrame)
-			' Three strings read without the frame's encoding come first: price, valid-until and
-			' contact URL. A single ReceivedAs byte follows, then seller name and description in
-			' _TextEncoding. After those come the picture MIME type and the logo.
+			' Three fields read without the frame's encoding come first: the price string, the
+			' valid-until date as 8 bytes with no $00, and the contact URL. A single ReceivedAs byte
+			' follows, then seller name and description in _TextEncoding. After those come the
+			' picture MIME type and the logo.
 			Dim _TextEncoding As TextEncoding = _Reader.ReadTextEncoding()
 			.TextEncoding = _TextEncoding
 			.PriceString = _Reader.ReadTextString()
-			.ValidUntil = _Reader.ReadTextString()
+			.ValidUntil = System.Text.Encoding.GetEncoding("iso-8859-1").GetString(_Reader.ReadBytes(8))
 			.ContactURL = _Reader.ReadTextString()
 			.ReceivedAs = _Reader.ReadByte()
 			.NameOfSeller = _Reader.ReadTextStringAccordingToEncoding(_TextEncoding)
@@ -771,7 +781,7 @@ Friend Class CommercialFrameOperation
 			Dim _TextEncoding As TextEncoding = .TextEncoding
 			_Writer.Write(CByte(_TextEncoding))
 			BinaryWriterExtensions.Write(_Writer, .PriceString)
-			BinaryWriterExtensions.Write(_Writer, .ValidUntil)
+			_Writer.Write(System.Text.Encoding.GetEncoding("iso-8859-1").GetBytes(.ValidUntil))
 			BinaryWriterExtensions.Write(_Writer, .ContactURL)
 			' One byte, placed between the contact URL and the seller name exactly as ReadField
 			' expects.

@@ -37,17 +37,6 @@ Public Class FrameOperationTests
         Dim UserURL = RoundTrip(New UserDefinedURLLinkFrame With {.TextEncoding = TextEncoding.Unicode, .Description = "Shop", .URL = "http://s"})
         Assert.Equal("Shop", UserURL.Description)
         Assert.Equal("http://s", UserURL.URL)
-
-        Dim Commercial As New CommercialFrame With {.PriceString = "EUR5", .ValidUntil = "20270101", .ContactURL = "http://c", .ReceivedAs = 2, .NameOfSeller = "Shop", .PictureMIMEType = "image/png"}
-        Commercial.SellerLogo.AddRange({CByte(7), CByte(0)})
-        Dim Read = RoundTrip(Commercial)
-        Assert.Equal("EUR5", Read.PriceString)
-        Assert.Equal("20270101", Read.ValidUntil)
-        Assert.Equal("http://c", Read.ContactURL)
-        Assert.Equal(2, Read.ReceivedAs)
-        Assert.Equal("Shop", Read.NameOfSeller)
-        Assert.Equal("image/png", Read.PictureMIMEType)
-        Assert.Equal({CByte(7), CByte(0)}, Read.SellerLogo)
     End Sub
 
     <Fact>
@@ -125,12 +114,7 @@ Public Class FrameOperationTests
     End Sub
 
     <Fact>
-    Public Sub OwnershipObjectFileIdentifierAndEncryptionFramesRoundTrip()
-        Dim Ownership = RoundTrip(New OwnershipFrame With {.PricePayed = "USD1", .DateOfPurch = "20261215", .Seller = "Shop"})
-        Assert.Equal("USD1", Ownership.PricePayed)
-        Assert.Equal("20261215", Ownership.DateOfPurch)
-        Assert.Equal("Shop", Ownership.Seller)
-
+    Public Sub ObjectFileIdentifierAndEncryptionFramesRoundTrip()
         Dim EncapsulatedObject As New GeneralEncapsulatedObject With {.MIMEType = "text/plain", .Filename = "a.txt", .ContentDescription = "d"}
         EncapsulatedObject.EncapsulatedObject.AddRange({CByte(&H61), CByte(0)})
         Dim ReadObject = RoundTrip(EncapsulatedObject)
@@ -146,6 +130,50 @@ Public Class FrameOperationTests
         Dim Encryption = RoundTrip(New EncryptionMethodRegistration With {.OwnerIdentifier = "http://e", .MethodSymbol = &H80})
         Assert.Equal("http://e", Encryption.OwnerIdentifier)
         Assert.Equal(&H80, Encryption.MethodSymbol)
+    End Sub
+
+    ''' <summary>
+    ''' Reads a body as another tagger writes it, then checks that writing the frame gives back
+    ''' the same body.
+    ''' </summary>
+    Private Shared Function ReadAndRewrite(Of T As ID3v2Frame)(_FrameID As String, _Body As Byte()) As T
+        Dim Header As New FrameHeader With {.FrameID = _FrameID, .Size = _Body.Length, .Flags = New BitArray(16)}
+        Dim Read = CType(ID3v2FrameOperationFactory.Create(_FrameID).Create(Header, New MemoryStream(_Body)), T)
+        Assert.Equal(_Body, ID3v2FrameOperationFactory.Create(_FrameID).Create(Read).ToArray().Skip(10).ToArray())
+        Return Read
+    End Function
+
+    <Fact>
+    Public Sub DatesWithoutATerminatorAndEveryInvolvedPersonAreReadAndWrittenBack()
+        Dim Latin = System.Text.Encoding.GetEncoding("iso-8859-1")
+
+        Dim Ownership = ReadAndRewrite(Of OwnershipFrame)("OWNE", Latin.GetBytes(Chr(0) & "USD9.99" & Chr(0) & "20261215" & "Shop" & Chr(0)))
+        Assert.Equal("USD9.99", Ownership.PricePayed)
+        Assert.Equal("20261215", Ownership.DateOfPurch)
+        Assert.Equal("Shop", Ownership.Seller)
+
+        Dim Commercial = ReadAndRewrite(Of CommercialFrame)("COMR", Latin.GetBytes(Chr(0) & "USD1.00" & Chr(0) & "20271231" & "http://c.example/" & Chr(0) & Chr(1) & "Seller" & Chr(0) & "Desc" & Chr(0) & "image/png" & Chr(0) & "LOGO"))
+        Assert.Equal("USD1.00", Commercial.PriceString)
+        Assert.Equal("20271231", Commercial.ValidUntil)
+        Assert.Equal("http://c.example/", Commercial.ContactURL)
+        Assert.Equal(1, Commercial.ReceivedAs)
+        Assert.Equal("Seller", Commercial.NameOfSeller)
+        Assert.Equal("Desc", Commercial.Description)
+        Assert.Equal("image/png", Commercial.PictureMIMEType)
+        Assert.Equal(Latin.GetBytes("LOGO"), Commercial.SellerLogo)
+
+        Dim People = {"producer", "Ann", "mixer", "Bob"}
+        Dim LatinList = ReadAndRewrite(Of InvolvedPeopleList)("IPLS", Latin.GetBytes(Chr(0) & String.Join(Chr(0), People) & Chr(0)))
+        Assert.Equal(String.Join(ChrW(0), People), LatinList.PeopleListStrings)
+
+        Dim UnicodeBody As New List(Of Byte) From {1}
+        For Each Person In People
+            UnicodeBody.AddRange({CByte(&HFF), CByte(&HFE)})
+            UnicodeBody.AddRange(System.Text.Encoding.Unicode.GetBytes(Person & ChrW(0)))
+        Next
+        Dim UnicodeList = ReadAndRewrite(Of InvolvedPeopleList)("IPLS", UnicodeBody.ToArray())
+        Assert.Equal(TextEncoding.Unicode, UnicodeList.TextEncoding)
+        Assert.Equal(String.Join(ChrW(0), People), UnicodeList.PeopleListStrings)
     End Sub
 
     <Fact>
