@@ -10,8 +10,15 @@ Public Class FrameOperationTests
     ''' </summary>
     Friend Shared Function RoundTrip(Of T As ID3v2Frame)(_ID3v2Frame As T) As T
         Dim Bytes As Byte() = ID3v2FrameOperationFactory.Create(_ID3v2Frame.FrameID).Create(_ID3v2Frame).ToArray()
-        Dim Header As New FrameHeader With {.FrameID = _ID3v2Frame.FrameID, .Size = Bytes.Length - 10, .Flags = New BitArray(16)}
-        Return CType(ID3v2FrameOperationFactory.Create(Header.FrameID).Create(Header, New MemoryStream(Bytes, 10, Bytes.Length - 10)), T)
+        Return ReadBody(Of T)(_ID3v2Frame.FrameID, Bytes.Skip(10).ToArray())
+    End Function
+
+    ''' <summary>
+    ''' Reads a frame body through the factory's operation for its ID, as a tag reader would.
+    ''' </summary>
+    Private Shared Function ReadBody(Of T As ID3v2Frame)(_FrameID As String, _Body As Byte()) As T
+        Dim Header As New FrameHeader With {.FrameID = _FrameID, .Size = _Body.Length, .Flags = New BitArray(16)}
+        Return CType(ID3v2FrameOperationFactory.Create(_FrameID).Create(Header, New MemoryStream(_Body)), T)
     End Function
 
     <Fact>
@@ -137,8 +144,7 @@ Public Class FrameOperationTests
     ''' the same body.
     ''' </summary>
     Private Shared Function ReadAndRewrite(Of T As ID3v2Frame)(_FrameID As String, _Body As Byte()) As T
-        Dim Header As New FrameHeader With {.FrameID = _FrameID, .Size = _Body.Length, .Flags = New BitArray(16)}
-        Dim Read = CType(ID3v2FrameOperationFactory.Create(_FrameID).Create(Header, New MemoryStream(_Body)), T)
+        Dim Read = ReadBody(Of T)(_FrameID, _Body)
         Assert.Equal(_Body, ID3v2FrameOperationFactory.Create(_FrameID).Create(Read).ToArray().Skip(10).ToArray())
         Return Read
     End Function
