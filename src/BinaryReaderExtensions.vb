@@ -43,8 +43,10 @@ Friend Module BinaryReaderExtensions
         End If
 
         ' Reversing puts the big-endian bytes in the order BitConverter reads on a
-        ' little-endian machine: 00 00 01 00 becomes 256.
+        ' little-endian machine: 00 00 01 00 becomes 256. Resize appends zero high bytes to a
+        ' counter shorter than 4 bytes, so 01 02 gives 258.
         Array.Reverse(readBytes)
+        Array.Resize(readBytes, 4)
         Return BitConverter.ToUInt32(readBytes, 0).ToString()
     End Function
 
@@ -129,9 +131,9 @@ Friend Module BinaryReaderExtensions
                 Return Encoding.GetEncoding("iso-8859-1").GetString(TextString.ToArray())
 
             Case TextEncoding.Unicode
-                ' Skips the two-byte byte order mark without checking it. The rest is decoded
-                ' as UTF-16 little-endian (Encoding.Unicode).
-                _BinaryReader.ReadBytes(2)
+                ' The two-byte byte order mark decides the byte order: FE FF is UTF-16
+                ' big-endian, anything else is decoded as UTF-16 little-endian (Encoding.Unicode).
+                Dim bom As Byte() = _BinaryReader.ReadBytes(2)
 
                 ' The string ends at the first two-byte unit of $00 $00, or at the end of the
                 ' stream.
@@ -141,7 +143,7 @@ Friend Module BinaryReaderExtensions
                     u = _BinaryReader.ReadBytes(2)
                 End While
 
-                Return Encoding.Unicode.GetString(TextString.ToArray())
+                Return If(bom.FirstOrDefault() = &HFE, Encoding.BigEndianUnicode, Encoding.Unicode).GetString(TextString.ToArray())
 
             Case Else
                 ' Any other encoding value returns Nothing and consumes no bytes.

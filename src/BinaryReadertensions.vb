@@ -19,18 +19,22 @@ Friend Module BinaryReadertensions
     End Function
 
     ''' <summary>
-    ''' The counter is big-endian and fills the rest of the frame. More than 4 bytes throws. For
-    ''' example, 00 00 01 02 gives "258".
+    ''' The counter is big-endian and fills the rest of the frame; no bytes give "". More than 4
+    ''' bytes throws. For example, 00 00 01 02 and 01 02 both give "258".
     ''' </summary>
     Public Function ReadCounter(ByVal _BinaryReader As BinaryReader) As String
         Dim Result As String
         Dim CounterBytes As Byte() = ReadBytesToEnd(_BinaryReader)
+        If CounterBytes.Length = 0 Then
+            Return ""
+        End If
         If CounterBytes.Length > 4 Then
             Throw New ID3v2Exception("カウンタの長さが４バイトを超えるフレームには対応していません")
         End If
         ' Reversing the bytes puts them in the low-byte-first order that BitConverter reads on
-        ' a little-endian machine.
+        ' a little-endian machine, and Resize adds the zero high bytes of a shorter counter.
         Array.Reverse(CounterBytes)
+        Array.Resize(CounterBytes, 4)
         Result = BitConverter.ToUInt32(CounterBytes, 0).ToString()
         Return Result
     End Function
@@ -88,7 +92,8 @@ Friend Module BinaryReadertensions
                 End Try
                 Return System.Text.Encoding.GetEncoding("iso-8859-1").GetString(BytesOfTextString.ToArray())
             Case TextEncoding.Unicode
-                ' The first two bytes are taken as the byte order mark and are not decoded.
+                ' The first two bytes are the byte order mark and are not decoded. FE FF means
+                ' big-endian; anything else is decoded as little-endian.
                 Dim BOMs As Byte() = _BinaryReader.ReadBytes(2)
                 Dim ByteReaded As Byte
                 Dim TerminationBytesJudging As Boolean = False
@@ -96,8 +101,9 @@ Friend Module BinaryReadertensions
                 Try
 
                     ByteReaded = _BinaryReader.ReadByte()
-                    ' A zero byte is held back. A following nonzero byte adds both, while a
-                    ' second zero ends the string with both zeros consumed.
+                    ' A zero byte that starts a two-byte unit is held back. A following nonzero
+                    ' byte adds both, while a second zero ends the string with both zeros
+                    ' consumed. A zero that ends a unit is kept.
                     Do While Not (TerminationBytesJudging And (ByteReaded = 0))
                         If TerminationBytesJudging Then
                             '前回の追加条件の判定中の場合
@@ -108,7 +114,7 @@ Friend Module BinaryReadertensions
                             End If
                         Else
                             '前回の追加条件の判定中でない場合
-                            If ByteReaded = 0 Then
+                            If ByteReaded = 0 AndAlso BytesOfTextString.Count Mod 2 = 0 Then
                                 TerminationBytesJudging = True
                             Else
                                 BytesOfTextString.Add(ByteReaded)
@@ -118,7 +124,7 @@ Friend Module BinaryReadertensions
                     Loop
                 Catch ex As EndOfStreamException
                 End Try
-                Return System.Text.Encoding.Unicode.GetString(BytesOfTextString.ToArray())
+                Return If(BOMs.FirstOrDefault() = &HFE, System.Text.Encoding.BigEndianUnicode, System.Text.Encoding.Unicode).GetString(BytesOfTextString.ToArray())
             Case Else
                 ' Any other encoding returns Nothing and reads nothing.
                 Return Nothing

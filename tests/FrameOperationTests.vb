@@ -85,6 +85,15 @@ Public Class FrameOperationTests
         Assert.Equal(TextEncoding.Unicode, Read.TextEncoding)
         Assert.Equal("a" & ChrW(&H100), Read.Description)
         Assert.Equal("Hello", Read.Value)
+
+        ' FE FF marks big-endian text, as other taggers may write it.
+        Dim BigEndian As Byte() = {1, &HFE, &HFF, 0, &H61, 1, 0, 0, 0, &HFE, &HFF, 0, &H48, 0, &H69, 0, 0}
+        Dim ReadBigEndian = ReadBody(Of UserDefinedTextInformationFrame)("TXXX", BigEndian)
+        Assert.Equal("a" & ChrW(&H100), ReadBigEndian.Description)
+        Assert.Equal("Hi", ReadBigEndian.Value)
+        Dim OtherVersionReader As New BinaryReader(New MemoryStream(BigEndian.Skip(1).ToArray()))
+        Assert.Equal("a" & ChrW(&H100), BinaryReadertensions.ReadTextStringAccordingToEncoding(OtherVersionReader, TextEncoding.Unicode))
+        Assert.Equal("Hi", BinaryReadertensions.ReadTextStringAccordingToEncoding(OtherVersionReader, TextEncoding.Unicode))
     End Sub
 
     <Fact>
@@ -201,12 +210,15 @@ Public Class FrameOperationTests
     End Sub
 
     <Fact>
-    Public Sub CountersRejectWhatTheyCannotHold()
+    Public Sub CountersReadShortBodiesAndRejectWhatTheyCannotHold()
         Dim Counter As New PlayCounter
         Assert.Throws(Of ID3v2Exception)(Sub() Counter.Counter = "-1")
         Dim Header As New FrameHeader With {.FrameID = "PCNT", .Size = 5, .Flags = New BitArray(16)}
         Assert.Throws(Of ID3v2Exception)(Function() ID3v2FrameOperationFactory.Create("PCNT").Create(Header, New MemoryStream(New Byte(4) {})))
         Assert.Equal("258", RoundTrip(New PlayCounter With {.Counter = "258"}).Counter)
+        Assert.Equal("258", ReadBody(Of PlayCounter)("PCNT", {1, 2}).Counter)
+        Assert.Equal("258", BinaryReadertensions.ReadCounter(New BinaryReader(New MemoryStream(New Byte() {1, 2}))))
+        Assert.Equal("", BinaryReadertensions.ReadCounter(New BinaryReader(New MemoryStream())))
     End Sub
 
 End Class
