@@ -52,6 +52,11 @@ Public Class EventTimingCodes
         MyBase.IsFileAlterPreservation = True
     End Sub
     Public Property TimeStampFormat As TimeStampFormat = TimeStampFormat.AbsoluteTime32BitSizedUsingMPEGFramesAsUnit
+    ''' <summary>
+    ''' The events after the time stamp format, each a type byte and a 4-byte time stamp, as
+    ''' raw bytes. Fill this list in place; the property cannot be given another list.
+    ''' </summary>
+    Public ReadOnly Property EventData As New List(Of Byte)
 
 End Class
 ' Chapter 4.
@@ -117,6 +122,11 @@ Public Class SynchronisedLyricsOrText
     Public Property TimeStampFormat As TimeStampFormat = TimeStampFormat.AbsoluteTime32BitSizedUsingMPEGFramesAsUnit
     Public Property ContentType As ContentType = ContentType.Other
     Public Property ContentDescriptor As String = ""
+    ''' <summary>
+    ''' The synced text after the content descriptor, each piece of text with its terminator
+    ''' and 4-byte time stamp, as raw bytes. Fill this list in place.
+    ''' </summary>
+    Public ReadOnly Property SyncedTextData As New List(Of Byte)
 
 End Class
 ' Chapter 4.

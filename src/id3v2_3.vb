@@ -289,6 +289,7 @@ Friend Class EventTimingCodesOperation
         Dim _Reader As New BinaryReader(_Field)
         With CType(ID3v2Frame, EventTimingCodes)
             .TimeStampFormat = _Reader.ReadTimeStampFormat()
+            .EventData.AddRange(_Reader.ReadBytesToEnd())
         End With
     End Sub
 
@@ -297,6 +298,7 @@ Friend Class EventTimingCodesOperation
             Dim _Field As New MemoryStream()
             Dim _Writer As New BinaryWriter(_Field)
             _Writer.Write(CByte(.TimeStampFormat))
+            _Writer.Write(.EventData)
             Return _Field
         End With
     End Function
@@ -396,8 +398,9 @@ Friend Class SynchronisedLyricsOrTextOperation
 	Protected Overrides Sub ReadField(ByVal _Field As MemoryStream)
 		Dim _Reader As New BinaryReader(_Field)
 		With CType(ID3v2Frame, SynchronisedLyricsOrText)
-			' Order: encoding byte, language, time stamp format, content type, descriptor.
-			' WriteField emits the same five items in the same order.
+			' Order: encoding byte, language, time stamp format, content type, descriptor, then
+			' the synced text to the end of the body. WriteField emits the same six items in the
+			' same order.
 			Dim _TextEncoding As TextEncoding = _Reader.ReadTextEncoding()
 			.TextEncoding = _TextEncoding
 			.Language = _Reader.ReadLanguage()
@@ -406,6 +409,7 @@ Friend Class SynchronisedLyricsOrTextOperation
 			' back as a single byte with CByte.
 			.ContentType = CType(_Reader.ReadContentType(), ContentType)
 			.ContentDescriptor = _Reader.ReadTextStringAccordingToEncoding(_TextEncoding)
+			.SyncedTextData.AddRange(_Reader.ReadBytesToEnd())
 		End With
 	End Sub
 
@@ -419,6 +423,7 @@ Friend Class SynchronisedLyricsOrTextOperation
 			_Writer.Write(CByte(.TimeStampFormat))
 			_Writer.Write(CByte(.ContentType))
 			_Writer.Write(.ContentDescriptor, _TextEncoding)
+			_Writer.Write(.SyncedTextData)
 			Return _Field
 		End With
 	End Function

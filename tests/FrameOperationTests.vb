@@ -192,6 +192,15 @@ Public Class FrameOperationTests
     End Sub
 
     <Fact>
+    Public Sub EventsAndSyncedTextAreWrittenBack()
+        Dim Events = ReadAndRewrite(Of EventTimingCodes)("ETCO", {2, 3, 0, 0, 3, &HE8, 4, 0, 0, 7, &HD0})
+        Assert.Equal(TimeStampFormat.AbsoluteTime32BitSizedUsingMillisecondsAsUnit, Events.TimeStampFormat)
+
+        Dim Lyrics = ReadAndRewrite(Of SynchronisedLyricsOrText)("SYLT", System.Text.Encoding.GetEncoding("iso-8859-1").GetBytes(Chr(0) & "eng" & Chr(2) & Chr(1) & "x" & Chr(0) & "la" & Chr(0) & Chr(0) & Chr(0) & Chr(0) & "d" & "li" & Chr(0) & Chr(0) & Chr(0) & Chr(0) & ChrW(200)))
+        Assert.Equal("x", Lyrics.ContentDescriptor)
+    End Sub
+
+    <Fact>
     Public Sub AttachedPictureKeepsItsImage()
         Dim Png As New MemoryStream()
         Using Bitmap As New Bitmap(3, 2)
