@@ -198,7 +198,7 @@ Friend Module BinaryWriterExtensions
                 Dim e As Encoding = Encoding.Unicode
                 Dim l As New List(Of Byte)()
                 ' FF FE is the UTF-16 little-endian byte order mark, matching
-                ' Encoding.Unicode. ReadTextStringAccordingToEncoding skips these two bytes.
+                ' Encoding.Unicode. ReadTextStringAccordingToEncoding reads them as the byte order.
                 l.Add(&HFF)
                 l.Add(&HFE)
                 l.AddRange(Encoding.Convert(DefaultEncoding, e, DefaultEncoding.GetBytes(_String)))
