@@ -70,8 +70,8 @@ Friend MustInherit Class ID3v2FrameOperation
 
         Dim FlagBits As BitArray
 
-        Dim SizeByteAllay As Byte()
-        Dim FlagByteAllay As Byte()
+        Dim SizeByteArray As Byte()
+        Dim FlagByteArray As Byte()
         Dim DataStream As MemoryStream
         Dim DataWriter As BinaryWriter
 
@@ -86,15 +86,15 @@ Friend MustInherit Class ID3v2FrameOperation
                                                       System.Text.Encoding.ASCII,
                                                       System.Text.Encoding.Default.GetBytes(_ID3v2Frame.FrameID)))
         ' Size
-        SizeByteAllay = New Byte(3) {}
+        SizeByteArray = New Byte(3) {}
         ' Array.Reverse assumes BitConverter gave little-endian bytes, as on x86. Example:
         ' size 300 (&H12C) is written 00 00 01 2C.
-        SizeByteAllay = BitConverter.GetBytes(CType(_ID3v2Frame.Size, UInt32))
-        Array.Reverse(SizeByteAllay)
-        DataWriter.Write(SizeByteAllay)
+        SizeByteArray = BitConverter.GetBytes(CType(_ID3v2Frame.Size, UInt32))
+        Array.Reverse(SizeByteArray)
+        DataWriter.Write(SizeByteArray)
 
         ' Flags
-        FlagByteAllay = New Byte(1) {}
+        FlagByteArray = New Byte(1) {}
         ' 16 bits. Bits not set here are written as zero.
         FlagBits = New BitArray(&H10)
         FlagBits(&HF) = _ID3v2Frame.IsTagAlterPreservation
@@ -104,10 +104,10 @@ Friend MustInherit Class ID3v2FrameOperation
         FlagBits(&H6) = _ID3v2Frame.IsEncryption
         FlagBits(&H5) = _ID3v2Frame.IsGroupingIdentity
         ' CopyTo puts index i in byte i \ 8 at bit i Mod 8, so index &HF becomes &H80 of
-        ' FlagByteAllay(1); the reversal makes that the first flag byte, as SetFrameHeader reads it.
-        FlagBits.CopyTo(FlagByteAllay, 0)
-        Array.Reverse(FlagByteAllay)
-        DataWriter.Write(FlagByteAllay)
+        ' FlagByteArray(1); the reversal makes that the first flag byte, as SetFrameHeader reads it.
+        FlagBits.CopyTo(FlagByteArray, 0)
+        Array.Reverse(FlagByteArray)
+        DataWriter.Write(FlagByteArray)
 
         ' Data
         DataWriter.Write(FieldStream.ToArray)
