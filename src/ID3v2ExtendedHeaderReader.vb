@@ -34,10 +34,9 @@ Friend Class ID3v2ExtendedHeaderReader
     End Function
 
     Function ReadExtendedFlags() As BitArray
-        Dim Size(1) As Byte
-        Size = _BinaryReader.ReadBytes(2)
+        Dim ExtendedFlags As Byte() = _BinaryReader.ReadBytes(2)
 
-        Return New BitArray(Size)
+        Return New BitArray(ExtendedFlags)
     End Function
 
 End Class
