@@ -194,8 +194,7 @@ Friend Module BinaryReaderExtensions
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()> _
     Public Function ReadUInt16BEToInteger(_BinaryReader As BinaryReader) As Integer
-        Dim ui16BE As Byte() = New Byte(1) {}
-        ui16BE = _BinaryReader.ReadBytes(2)
+        Dim ui16BE As Byte() = _BinaryReader.ReadBytes(2)
 
         Array.Reverse(ui16BE)
 
@@ -204,8 +203,7 @@ Friend Module BinaryReaderExtensions
 
     <System.Runtime.CompilerServices.Extension()> _
     Public Function ReadUInt24BEToInteger(_BinaryReader As BinaryReader) As Integer
-        Dim ui24BE As Byte() = New Byte(3) {}
-        ui24BE = _BinaryReader.ReadBytes(3)
+        Dim ui24BE As Byte() = _BinaryReader.ReadBytes(3)
 
         Array.Reverse(ui24BE)
         ' After reversal the three bytes are in low-to-high order. Resize appends a zero high
@@ -217,10 +215,8 @@ Friend Module BinaryReaderExtensions
 
     <System.Runtime.CompilerServices.Extension()> _
     Public Function ReadUInt32BEToLong(_BinaryReader As BinaryReader) As Long
-        Dim UInt32BE As Byte() = New Byte(3) {}
-
         ' 4バイト分を読み込む。
-        UInt32BE = _BinaryReader.ReadBytes(4)
+        Dim UInt32BE As Byte() = _BinaryReader.ReadBytes(4)
 
         Array.Reverse(UInt32BE)
 

@@ -40,8 +40,7 @@ Friend Module BinaryReadertensions
     End Function
 
     Public Function ReadExtendedFlags(ByVal _BinaryReader As BinaryReader) As BitArray
-        Dim ExtendedFlagBytes As Byte() = New Byte(1) {}
-        ExtendedFlagBytes = _BinaryReader.ReadBytes(2)
+        Dim ExtendedFlagBytes As Byte() = _BinaryReader.ReadBytes(2)
         ' BitArray index 0 is the lowest bit of the first byte, so that byte's top bit is
         ' index 7.
         Dim Result As New BitArray(ExtendedFlagBytes)
@@ -140,8 +139,7 @@ Friend Module BinaryReadertensions
     End Function
 
     Public Function ReadUInt16BEToInteger(ByVal _BinaryReader As BinaryReader) As Integer
-        Dim IntegerBytes As Byte() = New Byte(1) {}
-        IntegerBytes = _BinaryReader.ReadBytes(2)
+        Dim IntegerBytes As Byte() = _BinaryReader.ReadBytes(2)
         Array.Reverse(IntegerBytes)
         Return BitConverter.ToUInt16(IntegerBytes, 0)
     End Function
@@ -155,8 +153,7 @@ Friend Module BinaryReadertensions
         Return BitConverter.ToUInt32(IntegerBytes, 0)
     End Function
     Public Function ReadUInt32BEToLong(ByVal _BinaryReader As BinaryReader) As Long
-        Dim LongBytes As Byte() = New Byte(3) {}
-        LongBytes = _BinaryReader.ReadBytes(4)
+        Dim LongBytes As Byte() = _BinaryReader.ReadBytes(4)
         Array.Reverse(LongBytes)
         ' Returned as Long, so values above Integer.MaxValue stay positive. For example, FF FF
         ' FF FF gives 4294967295.

@@ -63,13 +63,11 @@ Friend Module BinaryWriterExtensions
     ''' <remarks></remarks>
     <System.Runtime.CompilerServices.Extension()> _
     Public Sub Write(_BinaryWriter As BinaryWriter, _Long As Long)
-        Dim b() As Byte = New Byte(3) {}
-
         ' CUInt throws OverflowException for negative values or values above
         ' UInteger.MaxValue. The value is written as 4 big-endian bytes: 257 gives 00 00 01
         ' 01.
         Dim uint32BE As UInteger = CUInt(_Long)
-        b = BitConverter.GetBytes(uint32BE)
+        Dim b As Byte() = BitConverter.GetBytes(uint32BE)
 
         Array.Reverse(b)
         _BinaryWriter.Write(b)

@@ -86,7 +86,6 @@ Friend MustInherit Class ID3v2FrameOperation
                                                       System.Text.Encoding.ASCII,
                                                       System.Text.Encoding.Default.GetBytes(_ID3v2Frame.FrameID)))
         ' Size
-        SizeByteArray = New Byte(3) {}
         ' Array.Reverse assumes BitConverter gave little-endian bytes, as on x86. Example:
         ' size 300 (&H12C) is written 00 00 01 2C.
         SizeByteArray = BitConverter.GetBytes(CType(_ID3v2Frame.Size, UInt32))
@@ -113,7 +112,7 @@ Friend MustInherit Class ID3v2FrameOperation
         DataWriter.Write(FieldStream.ToArray)
 
         ' Return.
-        Return CType(DataWriter.BaseStream, MemoryStream)
+        Return DataStream
 
     End Function
 

@@ -15,28 +15,24 @@ Friend Class ID3v2HeaderReader
     End Sub
 
     Function ReadID3v2OrFileIdentifier() As String
-        Dim ID3v2OrFileIdentifier(2) As Byte
-
-        ID3v2OrFileIdentifier = _BinaryReader.ReadBytes(3)
+        Dim ID3v2OrFileIdentifier As Byte() = _BinaryReader.ReadBytes(3)
 
         Return EncodingConvert(Encoding.ASCII, Encoding.Default, ID3v2OrFileIdentifier)
     End Function
 
     Function ReadMajorVersion() As Byte
-        Return CByte(_BinaryReader.ReadByte)
+        Return _BinaryReader.ReadByte
     End Function
 
     Function ReadRevisionNumber() As Byte
-        Return CByte(_BinaryReader.ReadByte)
+        Return _BinaryReader.ReadByte
     End Function
 
     ''' <summary>
     ''' Index 7 of the returned BitArray is the top bit of the flag byte.
     ''' </summary>
     Function ReadID3v2Flags() As BitArray
-        Dim ID3v2Flags(0) As Byte
-
-        ID3v2Flags = _BinaryReader.ReadBytes(1)
+        Dim ID3v2Flags As Byte() = _BinaryReader.ReadBytes(1)
 
         Return New BitArray(ID3v2Flags)
     End Function
@@ -46,8 +42,7 @@ Friend Class ID3v2HeaderReader
     ''' 2*128+1 = 257.
     ''' </summary>
     Function ReadID3v2Size() As Integer
-        Dim ID3v2Size(3) As Byte
-        ID3v2Size = _BinaryReader.ReadBytes(4)
+        Dim ID3v2Size As Byte() = _BinaryReader.ReadBytes(4)
 
         Return CInt(ReadSynchsafeIntegers(ID3v2Size))
     End Function

@@ -28,7 +28,7 @@ Friend Class UndeclaredID3v2FrameOperation
 
         bw.Write(o.Field)
 
-        Return CType(bw.BaseStream, MemoryStream)
+        Return ms
     End Function 'WriteField
 
 End Class 'UndeclaredID3v2FrameOperation
