@@ -5,11 +5,10 @@ Friend Class ID3v2FrameOperationFactory
     ''' </summary>
     Public Shared Function Create(_FrameID As String) As ID3v2FrameOperation
 
-        ' Select Case uses the first Case that matches. A frame ID not listed here is read as
-        ' raw bytes, so support for a new frame needs its own Case.
+        ' A frame ID not listed here is read as raw bytes, so support for a new frame needs its
+        ' own Case.
         Select Case _FrameID
             Case "UFID" : Create = New UniqueFileIdentifierOperation()
-            Case "TALB" : Create = New AlbumOrMovieOrShowTitleOperation()
             Case "TALB" : Create = New AlbumOrMovieOrShowTitleOperation()
             Case "TBPM" : Create = New BPMOperation()
             Case "TCOM" : Create = New ComposersOperation()
