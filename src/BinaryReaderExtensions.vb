@@ -102,10 +102,7 @@ Friend Module BinaryReaderExtensions
     End Function
 
     Private Function EncodingConvert(_SourceEncoding As Encoding, _DestinationEncoding As Encoding, _Bytes As Byte()) As [String]
-        Dim cb As Byte() = Encoding.Convert(_SourceEncoding, _DestinationEncoding, _Bytes)
-        Dim cs As [String] = _DestinationEncoding.GetString(cb)
-
-        Return cs
+        Return _DestinationEncoding.GetString(Encoding.Convert(_SourceEncoding, _DestinationEncoding, _Bytes))
     End Function
 
     <System.Runtime.CompilerServices.Extension()> _

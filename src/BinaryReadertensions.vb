@@ -23,7 +23,6 @@ Friend Module BinaryReadertensions
     ''' bytes throws. For example, 00 00 01 02 and 01 02 both give "258".
     ''' </summary>
     Public Function ReadCounter(ByVal _BinaryReader As BinaryReader) As String
-        Dim Result As String
         Dim CounterBytes As Byte() = ReadBytesToEnd(_BinaryReader)
         If CounterBytes.Length = 0 Then
             Return ""
@@ -35,16 +34,14 @@ Friend Module BinaryReadertensions
         ' a little-endian machine, and Resize adds the zero high bytes of a shorter counter.
         Array.Reverse(CounterBytes)
         Array.Resize(CounterBytes, 4)
-        Result = BitConverter.ToUInt32(CounterBytes, 0).ToString()
-        Return Result
+        Return BitConverter.ToUInt32(CounterBytes, 0).ToString()
     End Function
 
     Public Function ReadExtendedFlags(ByVal _BinaryReader As BinaryReader) As BitArray
         Dim ExtendedFlagBytes As Byte() = _BinaryReader.ReadBytes(2)
         ' BitArray index 0 is the lowest bit of the first byte, so that byte's top bit is
         ' index 7.
-        Dim Result As New BitArray(ExtendedFlagBytes)
-        Return Result
+        Return New BitArray(ExtendedFlagBytes)
     End Function
 
     Public Function ReadLanguage(ByVal _BinaryReader As BinaryReader) As String

@@ -55,11 +55,7 @@ Public MustInherit Class ID3v2Reader
     ''' encoding. With an ASCII source, bytes above 0x7F come back as '?'.
     ''' </summary>
     Protected Function EncodingConvert(_SourceEncoding As Encoding, _DestinationEncoding As Encoding, _Bytes As Byte()) As [String]
-        Dim cb As Byte() = Encoding.Convert(_SourceEncoding, _DestinationEncoding, _Bytes)
-
-        Dim cs As [String] = _DestinationEncoding.GetString(cb)
-
-        Return cs
+        Return _DestinationEncoding.GetString(Encoding.Convert(_SourceEncoding, _DestinationEncoding, _Bytes))
     End Function
 
     ''' <summary>
