@@ -57,10 +57,11 @@ Public Class FrameOperationTests
 
     <Fact>
     Public Sub ReverbKeepsItsTwoByteValuesAndThoseAfterThem()
-        Dim Bytes = ID3v2FrameOperationFactory.Create("RVRB").Create(New Reverb With {.ReverbLeft = 300, .ReverbRight = 2, .PremixRightToLeft = 9}).ToArray()
+        Dim Written As New Reverb With {.ReverbLeft = 300, .ReverbRight = 2, .PremixRightToLeft = 9}
+        Dim Bytes = ID3v2FrameOperationFactory.Create("RVRB").Create(Written).ToArray()
         Assert.Equal(12, Bytes.Length - 10)
 
-        Dim Read = RoundTrip(New Reverb With {.ReverbLeft = 300, .ReverbRight = 2, .PremixRightToLeft = 9})
+        Dim Read = RoundTrip(Written)
         Assert.Equal(300, Read.ReverbLeft)
         Assert.Equal(2, Read.ReverbRight)
         Assert.Equal(9, Read.PremixRightToLeft)
@@ -103,9 +104,10 @@ Public Class FrameOperationTests
         Assert.Equal(5, Read.Rating)
         Assert.Equal("1000", Read.Counter)
 
-        Dim Bytes = ID3v2FrameOperationFactory.Create("POPM").Create(New Popularimeter With {.EmailToUser = "a@b", .Rating = 5}).ToArray()
+        Dim WithoutCounter As New Popularimeter With {.EmailToUser = "a@b", .Rating = 5}
+        Dim Bytes = ID3v2FrameOperationFactory.Create("POPM").Create(WithoutCounter).ToArray()
         Assert.Equal(5, Bytes.Length - 10)
-        Assert.Equal("", RoundTrip(New Popularimeter With {.EmailToUser = "a@b", .Rating = 5}).Counter)
+        Assert.Equal("", RoundTrip(WithoutCounter).Counter)
     End Sub
 
     <Fact>
@@ -222,8 +224,7 @@ Public Class FrameOperationTests
     Public Sub CountersReadShortBodiesAndRejectWhatTheyCannotHold()
         Dim Counter As New PlayCounter
         Assert.Throws(Of ID3v2Exception)(Sub() Counter.Counter = "-1")
-        Dim Header As New FrameHeader With {.FrameID = "PCNT", .Size = 5, .Flags = New BitArray(16)}
-        Assert.Throws(Of ID3v2Exception)(Function() ID3v2FrameOperationFactory.Create("PCNT").Create(Header, New MemoryStream(New Byte(4) {})))
+        Assert.Throws(Of ID3v2Exception)(Function() ReadBody(Of PlayCounter)("PCNT", New Byte(4) {}))
         Assert.Equal("258", RoundTrip(New PlayCounter With {.Counter = "258"}).Counter)
         Assert.Equal("258", ReadBody(Of PlayCounter)("PCNT", {1, 2}).Counter)
         Assert.Equal("258", BinaryReadertensions.ReadCounter(New BinaryReader(New MemoryStream(New Byte() {1, 2}))))
